@@ -1,0 +1,201 @@
+Imports System.Drawing.Imaging
+Imports System.Runtime.InteropServices
+Imports System.Drawing.Drawing2D
+Imports System.Diagnostics
+Imports System.IO
+Imports System.Threading
+Imports Microsoft.Win32
+Imports System.Windows.Forms
+
+Module modMain
+
+    ' Keeps track of the application path
+    Friend ApplicationPath As String
+    Friend NubsSettings As New AppSettings
+
+    'This routine converts an image to gray.  It matches the resolution of the original image.
+    Friend Function ImageGrayscale(ByVal source) As Image
+        Dim bmp As Bitmap
+        Dim G As Graphics
+        Try
+            bmp = New Bitmap(CType(source, Bitmap))
+
+            If (bmp.VerticalResolution <> source.VerticalResolution) Then
+                bmp.SetResolution(source.HorizontalResolution, source.VerticalResolution)
+            End If
+
+            G = Graphics.FromImage(bmp)
+            ' Clears the copied pixels so the gray result is not blended over the original
+            ' colours.
+            G.Clear(Color.Transparent)
+
+            ' Luma weights summing to 1 keep white white; pure red 255 becomes gray 76. The alpha
+            ' row passes through unchanged.
+            Dim Bright()() As Single = {
+                                       New Single() {0.299, 0.299, 0.299, 0, 0},
+                                       New Single() {0.587, 0.587, 0.587, 0, 0},
+                                       New Single() {0.114, 0.114, 0.114, 0, 0},
+                                       New Single() {0, 0, 0, 1, 0},
+                                       New Single() {0, 0, 0, 0, 1}}
+            Dim CM As New ColorMatrix(Bright)
+            Dim Att As New ImageAttributes()
+            Att.SetColorMatrix(CM)
+            G.DrawImage(source, New Rectangle(0, 0, source.Width, source.Height), 0, 0, source.Width, source.Height, GraphicsUnit.Pixel, Att)
+            G.Dispose()
+            source.Dispose()
+            Return bmp
+
+        Catch ex As OutOfMemoryException
+            ' On low memory, frees whatever was created and retries with the slower per-pixel
+            ' method.
+            If G Is Nothing Then
+            Else
+                G.Dispose()
+            End If
+            If bmp Is Nothing Then
+            Else
+                bmp.Dispose()
+            End If
+            Return ImageGrayscaleRedundant(source)
+        End Try
+    End Function
+
+    ' This routine converts a Bitmap to gray.  This is the backup function if ImageGrayscale fails.
+    Friend Function ImageGrayscaleRedundant(ByVal source As Bitmap) As Bitmap
+        ' Disposes source; the returned Bitmap takes its place.
+        Dim bmp As Bitmap = New Bitmap(source.Width, source.Height)
+
+        For y As Integer = 0 To bmp.Height - 1
+            For x As Integer = 0 To bmp.Width - 1
+
+                Dim pixel As Color = source.GetPixel(x, y)
+                ' Same weights as ImageGrayscale: (200,100,50) gives 59.8+58.7+5.7=124.2, stored
+                ' as 124.
+                Dim intColor As Integer = CType(((pixel.R * 0.299) + (pixel.G * 0.587) + (pixel.B * 0.114)), Integer)
+
+                ' Keeps the source alpha so transparent areas stay transparent.
+                bmp.SetPixel(x, y, Color.FromArgb(pixel.A, intColor, intColor, intColor))
+            Next
+        Next
+
+        source.Dispose()
+        Return bmp
+
+    End Function
+
+    Public ActiveTheme As ThemeToolbox.NubTheme
+
+    ' Used to store a theme's font information
+    Public ThemeFont As Font
+    Public ThemeFontColor As Color
+
+    '   Sets the size of the working set of a process in memory
+    <DllImport("kernel32.dll", SetLastError:=True)> _
+    Friend Function SetProcessWorkingSetSize(ByVal hProcess As Integer, ByVal dwMinimumWorkingSetSize As Integer, ByVal dwMaximumWorkingSetSize As Integer) As Integer
+    End Function 'SetProcessWorkingSetSize
+
+    ' Colorizes an image 
+    Friend Function ColorizeImage(ByVal TargetImage, ByVal NewColor) As Bitmap
+
+        ' NewColor may be an HTML colour string such as "#FF8000" or a Color. TargetImage is
+        ' disposed on success. Indexed images come back unchanged, as do images that cannot be
+        ' locked.
+        Dim MyColor As Color
+        If NewColor.GetType Is GetType(String) Then
+            MyColor = System.Drawing.ColorTranslator.FromHtml(CType(NewColor, String))
+        ElseIf NewColor.GetType Is GetType(Color) Then
+            MyColor = CType(NewColor, Color)
+        End If
+
+        ' This routine does not work for indexed images!
+        If TargetImage.PixelFormat = PixelFormat.Format8bppIndexed Then Return CType(TargetImage, Bitmap)
+
+        Dim tColor As Color = TargetImage.GetPixel(0, 0)
+
+        Dim Brightness As Single = tColor.GetBrightness
+
+        ' Only hue and saturation come from the chosen colour; each pixel keeps its own
+        ' brightness.
+        Dim Hue As Single = MyColor.GetHue
+        Dim Saturation As Single = MyColor.GetSaturation
+
+
+        ' Force a conversion to 32bpp image for low resolution images
+        Dim bmp As Bitmap
+        ' Images below 96 DPI are redrawn into a 32bpp ARGB copy.
+        If TargetImage.VerticalResolution < 96.0F Then
+            bmp = New Bitmap(CInt(TargetImage.Width), CInt(TargetImage.Height), PixelFormat.Format32bppArgb)
+            Dim g As Graphics = Graphics.FromImage(bmp)
+            g.DrawImage(TargetImage, 0, 0, CInt(TargetImage.Width), CInt(TargetImage.Height))
+            g.Dispose()
+            g = Nothing
+        Else
+            bmp = CType(TargetImage.Clone(), Bitmap)
+        End If
+
+        ' Lock the target image
+        Dim bmd As BitmapData
+        Dim bmBits As IntPtr
+
+        Try
+
+            bmd = bmp.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), ImageLockMode.ReadWrite, bmp.PixelFormat)
+            bmBits = bmd.Scan0
+        Catch e1 As ArgumentException
+            Return CType(TargetImage, Bitmap)
+        Catch e2 As Exception
+            Return CType(TargetImage, Bitmap)
+        End Try
+
+        ' Total byte count, not a row width: stride 400 × height 100 = 40000 bytes.
+        Dim Stride As Integer = bmd.Stride * bmd.Height
+
+        ' Create byte array to copy pixel values
+        Dim Pixels As Byte() = New Byte(Stride) {}
+
+        ' Copy values into the array
+        Marshal.Copy(bmd.Scan0, Pixels, 0, Stride)
+
+        ' Perform the transformation
+        ' Replace hue and saturation on all pixels, keep brightness
+        ' this will => grayscale & sepia image to be colorised.
+
+        Dim hslrgb As HLSRGB
+
+        Dim pos As Integer = 0
+        For y As Integer = 0 To bmp.Height - 1
+            For x As Integer = 0 To bmp.Width - 1
+                ' Bytes are stored in B, G, R order, so red sits at pos+2.
+                Dim pillow As Color = Color.FromArgb(
+                Pixels(pos + 2),
+                Pixels(pos + 1),
+                Pixels(pos))
+
+                Dim d As Single = pillow.GetBrightness / Brightness
+
+                Dim BrightnessMix As Single = (pillow.GetBrightness + MyColor.GetBrightness) / 2
+
+                hslrgb = New HLSRGB(Hue, pillow.GetBrightness, Saturation)
+
+                Pixels(pos) = hslrgb.Blue
+                Pixels(pos + 1) = hslrgb.Green
+                Pixels(pos + 2) = hslrgb.Red
+                ' Steps 4 bytes per pixel, matching the 32bpp layout.
+                pos += 4
+            Next
+        Next
+
+        ' Copy the values back to the bitmap
+        Marshal.Copy(Pixels, 0, bmd.Scan0, Stride)
+
+        ' Unlock the bits of the bitmap.
+        bmp.UnlockBits(bmd)
+
+        ' Clean up
+        TargetImage.Dispose()
+
+        ' return the bitmap
+        Return bmp
+    End Function
+
+End Module
