@@ -120,7 +120,7 @@ Public Class DialogBase
     ''' PaintBackground Method
     ''' </summary>
     Protected Sub PaintBackground(ByRef g As Graphics, _
-        Optional ByVal StartColor = Nothing, Optional ByVal r = Nothing)
+        Optional ByVal StartColor As Object = Nothing, Optional ByVal r As Object = Nothing)
         ' The optional arguments are untyped Objects; StartColor defaults to ControlLight and r to
         ' the whole client area. The blend runs top to bottom: StartColor, then Control at 80
         ' percent, then ControlDark at the bottom. It replaces the two colours given to the brush.

@@ -38,7 +38,7 @@ Public Class frmConfigure
     Dim _Wallpaper As Bitmap
     Dim _SampleIcon As Bitmap
     Dim _WallpaperRect As Rectangle
-    Dim _Themes As ArrayList
+    Dim _Themes As New ArrayList
     Dim _ThemeListTitleFont, _ThemeListSmallFont As Font
     Dim _ActiveTheme As NubTheme
     Dim _Pen As Pen
@@ -74,6 +74,10 @@ Public Class frmConfigure
     ''' toggling visibility.
     ''' </summary>
     Private Sub frmConfigure_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' The pages fill the inside of the white panel that OnPaint draws.
+        _PanelLocation = New Point(12, 56)
+        _PanelSize = New Size(ClientSize.Width - 25, ClientSize.Height - 99)
+
         _PanelGeneral.Location = _PanelLocation
         _PanelGeneral.Size = _PanelSize
 
@@ -256,7 +260,7 @@ Public Class frmConfigure
     ''' anything is disposed so that list drawing and measuring during teardown stop touching
     ''' themes.
     ''' </summary>
-    Private Sub frmConfigure_Closing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.Closing
+    Private Sub frmConfigure_Closing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If _CancelClose Then
             e.Cancel = True
             _CancelClose = False

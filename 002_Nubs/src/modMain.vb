@@ -13,6 +13,101 @@ Module modMain
     Friend ApplicationPath As String
     Friend NubsSettings As New AppSettings
 
+    ' The tray icon, the open nubs by window handle, and each window's rectangle at the last poll
+    Private _TrayIcon As NotifyIcon
+    Private _Nubs As New Dictionary(Of Integer, frmNub)
+    Private _LastRects As New Dictionary(Of Integer, Rectangle)
+
+    Private Structure RECT
+        Dim Left As Integer
+        Dim Top As Integer
+        Dim Right As Integer
+        Dim Bottom As Integer
+    End Structure
+
+    Private Delegate Function EnumWindowsProc(ByVal hWnd As Integer, ByVal lParam As Integer) As Boolean
+    Private Declare Function EnumWindows Lib "user32" (ByVal lpEnumFunc As EnumWindowsProc, ByVal lParam As Integer) As Integer
+    Private Declare Function IsWindowVisible Lib "user32" (ByVal hWnd As Integer) As Integer
+    Private Declare Function GetWindowRect Lib "user32" (ByVal hWnd As Integer, ByRef lpRect As RECT) As Integer
+    Private Declare Function GetWindowThreadProcessId Lib "user32" (ByVal hWnd As Integer, ByRef lpdwProcessId As Integer) As Integer
+
+    Sub Main()
+        ApplicationPath = Application.StartupPath
+        ThemeFont = New Font("Tahoma", 11.0!, FontStyle.Regular, GraphicsUnit.World)
+        ThemeFontColor = Color.Black
+        ActiveTheme = ThemeToolbox.LoadDefaultTheme()
+
+        Dim TrayMenu As New ContextMenuStrip
+        TrayMenu.Items.Add("Options...", Nothing, AddressOf Options_Click)
+        TrayMenu.Items.Add("Exit", Nothing, AddressOf Exit_Click)
+        _TrayIcon = New NotifyIcon With {.Icon = My.Resources.NubsTray, .Text = "Nubs", .ContextMenuStrip = TrayMenu, .Visible = True}
+
+        Dim Watcher As New Windows.Forms.Timer With {.Interval = 250}
+        AddHandler Watcher.Tick, AddressOf Watcher_Tick
+        Watcher.Start()
+
+        Application.Run()
+    End Sub
+
+    Private Sub Options_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim Options As New _Config
+        ' OK may have changed the theme, so every open nub is redrawn.
+        If Options.ShowDialog() = DialogResult.OK Then
+            For Each Nub As frmNub In _Nubs.Values
+                Nub.RefreshTheme()
+            Next
+        End If
+        Options.Dispose()
+    End Sub
+
+    Private Sub Exit_Click(ByVal sender As Object, ByVal e As EventArgs)
+        For Each Nub As frmNub In New List(Of frmNub)(_Nubs.Values)
+            Nub.RecoverWindow()
+        Next
+        _TrayIcon.Visible = False
+        Application.Exit()
+    End Sub
+
+    ''' <summary>
+    ''' Polls the other programs' top-level windows and acts on each whose rectangle changed since
+    ''' the last poll: a visible one with no nub that now reaches past the virtual screen gets one;
+    ''' a nubbed one takes its new position and is hidden again when past the screen.
+    ''' </summary>
+    Private Sub Watcher_Tick(ByVal sender As Object, ByVal e As EventArgs)
+        Dim Screen As Rectangle = SystemInformation.VirtualScreen
+        Dim OwnId As Integer = Process.GetCurrentProcess.Id
+        Dim Rects As New Dictionary(Of Integer, Rectangle)
+
+        EnumWindows(Function(hWnd As Integer, lParam As Integer)
+                        Dim pId As Integer
+                        Dim r As RECT
+                        GetWindowThreadProcessId(hWnd, pId)
+                        If pId <> OwnId AndAlso GetWindowRect(hWnd, r) <> 0 Then
+                            Rects(hWnd) = Rectangle.FromLTRB(r.Left, r.Top, r.Right, r.Bottom)
+                        End If
+                        Return True
+                    End Function, 0)
+
+        For Each Window As KeyValuePair(Of Integer, Rectangle) In Rects
+            Dim Last As Rectangle
+            If Not _LastRects.TryGetValue(Window.Key, Last) OrElse Last = Window.Value Then Continue For
+
+            If _Nubs.ContainsKey(Window.Key) Then
+                _Nubs(Window.Key).WindowLastRect = Window.Value.Location
+                If Not Screen.Contains(Window.Value) Then _Nubs(Window.Key).RenubWindow(Window.Value)
+            ElseIf Not Screen.Contains(Window.Value) AndAlso IsWindowVisible(Window.Key) <> 0 Then
+                Dim Nub As New frmNub(False)
+                Nub.WindowHandle = New IntPtr(Window.Key)
+                Nub.WindowRect = Window.Value
+                Nub.WindowLastRect = Last.Location
+                _Nubs(Window.Key) = Nub
+                AddHandler Nub.FormClosed, Sub() _Nubs.Remove(Window.Key)
+                Nub.Show()
+            End If
+        Next
+        _LastRects = Rects
+    End Sub
+
     'This routine converts an image to gray.  It matches the resolution of the original image.
     Friend Function ImageGrayscale(ByVal source) As Image
         Dim bmp As Bitmap
