@@ -567,5 +567,8 @@ Public Class CarbonColorDialog
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         _Result = Windows.Forms.DialogResult.Cancel
+        ' Mono closes a modal form as soon as the button sets DialogResult, before this handler runs,
+        ' so the result is set again here.
+        Me.DialogResult = _Result
     End Sub
 End Class

@@ -854,14 +854,16 @@ Public Class frmNub
         If nFill > _NubFill.Height Then nFill = _NubFill.Height
         Me.Height = _NubLeft.Height + _NubRight.Height + nFill
 
-        ' With vertical text, the width and height of the text rectangle are swapped in the
-        ' DrawString below.
-        sf.FormatFlags = StringFormatFlags.DirectionVertical
+        ' The title runs down the tab, a quarter turn clockwise, so the width and height of the
+        ' text rectangle are swapped. The turn is made by the transform: libgdiplus garbles
+        ' StringFormatFlags.DirectionVertical.
 
         g.DrawImage(_NubLeft, ActiveTheme.VertLeftRect.X, ActiveTheme.VertLeftRect.Y, _NubLeft.Width, _NubLeft.Height)
         g.DrawImage(_NubFill, ActiveTheme.VertMiddleRect.X, ActiveTheme.VertMiddleRect.Y, _NubFill.Width, nFill)
         g.DrawImage(_NubRight, ActiveTheme.VertRightRect.X, ActiveTheme.VertMiddleRect.Y + nFill, _NubRight.Width, _NubRight.Height)
-        g.DrawString(_WindowText, ThemeFont, sbFont, New Rectangle(x01, y01, CInt(TextRectangle.Height), CInt(TextRectangle.Width)), sf)
+        g.TranslateTransform(x01 + CInt(TextRectangle.Height), y01)
+        g.RotateTransform(90)
+        g.DrawString(_WindowText, ThemeFont, sbFont, New Rectangle(0, 0, CInt(TextRectangle.Width), CInt(TextRectangle.Height)), sf)
 
     End Select
 

@@ -44,10 +44,8 @@ Public Class CarbonTests
     <Fact>
     Public Sub EscapeCancelsTheColorDialog()
         Dim Dialog As New CarbonColorDialog
-        Dialog.Show()
-        GetType(Form).GetMethod("ProcessDialogKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Dialog, New Object() {Keys.Escape})
-        Dialog.Close()
-        Assert.Equal(DialogResult.Cancel, Dialog.DialogResult)
+        AddHandler Dialog.Shown, Sub() GetType(Form).GetMethod("ProcessDialogKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Dialog, New Object() {Keys.Escape})
+        Assert.Equal(DialogResult.Cancel, Dialog.ShowDialog())
     End Sub
 
     <Fact>
