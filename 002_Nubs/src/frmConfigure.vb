@@ -321,7 +321,7 @@ Public Class frmConfigure
         e.Graphics.DrawLine(SystemPens.GrayText, _CheckUpdates.Left, _CheckUpdates.Top + _CheckUpdates.Height + 15, sender.Width - 18, _CheckUpdates.Top + _CheckUpdates.Height + 15)
         ' This position must match ImagePos in Load, or the edge checkboxes no longer surround the
         ' image.
-        e.Graphics.DrawImage(_DesktopIcon, (sender.width - _DesktopIcon.Width) / 2, _CheckTop.Top + _CheckTop.Height + 4, _DesktopIcon.Width, _DesktopIcon.Height)
+        e.Graphics.DrawImage(_DesktopIcon, CInt((sender.width - _DesktopIcon.Width) / 2), _CheckTop.Top + _CheckTop.Height + 4, _DesktopIcon.Width, _DesktopIcon.Height)
 
     End Sub
 

@@ -121,6 +121,11 @@ Public Class OptionsTests
         Options.Show()
         Assert.True(Options._PanelGeneral.Visible)
         Assert.True(Options._CheckBottom.Checked)
+        ' The edge boxes frame the desktop picture.
+        Using Shot As New Bitmap(Options._PanelGeneral.Width, Options._PanelGeneral.Height)
+            Options._PanelGeneral.DrawToBitmap(Shot, New Rectangle(Point.Empty, Shot.Size))
+            Assert.Equal(Global.Nubs.My.Resources.desktop.GetPixel(72, 40), Shot.GetPixel(Options._CheckBottom.Left + Options._CheckBottom.Width \ 2, Options._CheckTop.Bottom + 44))
+        End Using
         Assert.Equal(New Object() {"Default", "Slate"}, Options._ListTheme.Items.Cast(Of Object).ToArray())
 
         CarbonTests.Raise(Options._ThemesButton, "OnClick", EventArgs.Empty)
