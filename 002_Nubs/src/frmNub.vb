@@ -89,7 +89,7 @@ Public Class frmNub
     Dim Y As Integer
   End Structure
 
-  Private Structure RECT
+  Friend Structure RECT
     Dim Left As Integer
     Dim Top As Integer
     Dim Right As Integer

@@ -18,17 +18,10 @@ Module modMain
     Private _Nubs As New Dictionary(Of Integer, frmNub)
     Private _LastRects As New Dictionary(Of Integer, Rectangle)
 
-    Private Structure RECT
-        Dim Left As Integer
-        Dim Top As Integer
-        Dim Right As Integer
-        Dim Bottom As Integer
-    End Structure
-
     Private Delegate Function EnumWindowsProc(ByVal hWnd As Integer, ByVal lParam As Integer) As Boolean
     Private Declare Function EnumWindows Lib "user32" (ByVal lpEnumFunc As EnumWindowsProc, ByVal lParam As Integer) As Integer
     Private Declare Function IsWindowVisible Lib "user32" (ByVal hWnd As Integer) As Integer
-    Private Declare Function GetWindowRect Lib "user32" (ByVal hWnd As Integer, ByRef lpRect As RECT) As Integer
+    Private Declare Function GetWindowRect Lib "user32" (ByVal hWnd As Integer, ByRef lpRect As frmNub.RECT) As Integer
     Private Declare Function GetWindowThreadProcessId Lib "user32" (ByVal hWnd As Integer, ByRef lpdwProcessId As Integer) As Integer
 
     Sub Main()
@@ -80,7 +73,7 @@ Module modMain
 
         EnumWindows(Function(hWnd As Integer, lParam As Integer)
                         Dim pId As Integer
-                        Dim r As RECT
+                        Dim r As frmNub.RECT
                         GetWindowThreadProcessId(hWnd, pId)
                         If pId <> OwnId AndAlso GetWindowRect(hWnd, r) <> 0 Then
                             Rects(hWnd) = Rectangle.FromLTRB(r.Left, r.Top, r.Right, r.Bottom)
