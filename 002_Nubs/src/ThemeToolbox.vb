@@ -85,7 +85,6 @@ Module ThemeToolbox
                 .IconLeftPos = ParsePoint(X.<IconLeftPos>.Value)
                 .IconRightPos = ParsePoint(X.<IconRightPos>.Value)
             End With
-            If Theme.Name Is Nothing Then Throw New InvalidDataException("The theme has no name.")
             Return Theme
         Catch ex As Exception
             Theme.Dispose()
