@@ -101,6 +101,25 @@ Public Class OptionsTests
     End Sub
 
     <Fact>
+    Public Sub AboutNubsShowsTheAboutBoxAndAClickClosesIt()
+        Desktop.Prepare()
+        Dim Options As New _Config
+        Options.Show()
+        Dim About As frmAbout = Global.Nubs.My.MyProject.Forms.frmAbout
+        Dim Seen As Size
+        AddHandler About.Shown, Sub()
+                                    Seen = About.Size
+                                    CarbonTests.Raise(About, "OnClick", EventArgs.Empty)
+                                End Sub
+        Dim Link As LinkLabel = CType(Find(Options, "About Nubs"), LinkLabel)
+        CarbonTests.Raise(Link, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(Link.Links(0)))
+        ' The box takes the size of its picture; the click closed it, or the call would not return.
+        Assert.Equal(Global.Nubs.My.Resources.about.Size, Seen)
+        Assert.False(About.Visible)
+        Options.Close()
+    End Sub
+
+    <Fact>
     Public Sub TheDistanceBoxTakesDigitsOnly()
         Desktop.Prepare()
         Dim Options As New _Config
