@@ -50,6 +50,7 @@ Namespace Global.Shellscape.Builder
             Controls.AddRange(New Control() {_PagePanel, _PageList, ButtonBar})
             AcceptButton = OkButton
             CancelButton = Cancel
+            StartPosition = FormStartPosition.CenterScreen
         End Sub
 
         Public Sub AddPage(ByVal Page As ConfigPage)

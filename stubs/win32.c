@@ -165,6 +165,14 @@ static void gp_load(void)
 {
     void *h = dlopen("libgdiplus.so.0", RTLD_NOW);
     if (!h) return;
+    /* libgdiplus makes no bitmap before GdiplusStartup, which System.Drawing runs only on its
+       first use; a second startup from System.Drawing is taken too. */
+    struct { unsigned int version; void *debug; int no_thread, no_codecs; } in = { 1, NULL, 0, 0 };
+    struct { void *hook, *unhook; } out;
+    uintptr_t token;
+    int (*startup)(uintptr_t *, void *, void *);
+    *(void **)&startup = dlsym(h, "GdiplusStartup");
+    if (startup) startup(&token, &in, &out);
     *(void **)&gp_width = dlsym(h, "GdipGetImageWidth");
     *(void **)&gp_height = dlsym(h, "GdipGetImageHeight");
     *(void **)&gp_lock = dlsym(h, "GdipBitmapLockBits");

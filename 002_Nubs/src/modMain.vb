@@ -13,10 +13,12 @@ Module modMain
     Friend ApplicationPath As String
     Friend NubsSettings As New AppSettings
 
-    ' The tray icon, the open nubs by window handle, and each window's rectangle at the last poll
+    ' The tray icon, the open nubs by window handle, each window's rectangle at the last poll and
+    ' its last position wholly inside the virtual screen
     Private _TrayIcon As NotifyIcon
     Private _Nubs As New Dictionary(Of Integer, frmNub)
     Private _LastRects As New Dictionary(Of Integer, Rectangle)
+    Private _InsidePos As New Dictionary(Of Integer, Point)
 
     Private Delegate Function EnumWindowsProc(ByVal hWnd As Integer, ByVal lParam As Integer) As Boolean
     Private Declare Function EnumWindows Lib "user32" (ByVal lpEnumFunc As EnumWindowsProc, ByVal lParam As Integer) As Integer
@@ -63,8 +65,9 @@ Module modMain
 
     ''' <summary>
     ''' Polls the other programs' top-level windows and acts on each whose rectangle changed since
-    ''' the last poll: a visible one with no nub that now reaches past the virtual screen gets one;
-    ''' a nubbed one takes its new position and is hidden again when past the screen.
+    ''' the last poll: a visible one with no nub that now reaches past the virtual screen gets one,
+    ''' placed back where it last lay inside the screen; a nubbed one takes its new position inside
+    ''' the screen, and is hidden again when past it.
     ''' </summary>
     Private Sub Watcher_Tick(ByVal sender As Object, ByVal e As EventArgs)
         Dim Screen As Rectangle = SystemInformation.VirtualScreen
@@ -83,16 +86,16 @@ Module modMain
 
         For Each Window As KeyValuePair(Of Integer, Rectangle) In Rects
             Dim Last As Rectangle
+            If Screen.Contains(Window.Value) Then _InsidePos(Window.Key) = Window.Value.Location
             If Not _LastRects.TryGetValue(Window.Key, Last) OrElse Last = Window.Value Then Continue For
 
             If _Nubs.ContainsKey(Window.Key) Then
-                _Nubs(Window.Key).WindowLastRect = Window.Value.Location
-                If Not Screen.Contains(Window.Value) Then _Nubs(Window.Key).RenubWindow(Window.Value)
+                If Screen.Contains(Window.Value) Then _Nubs(Window.Key).WindowLastRect = Window.Value.Location Else _Nubs(Window.Key).RenubWindow(Window.Value)
             ElseIf Not Screen.Contains(Window.Value) AndAlso IsWindowVisible(Window.Key) <> 0 Then
                 Dim Nub As New frmNub(False)
                 Nub.WindowHandle = New IntPtr(Window.Key)
                 Nub.WindowRect = Window.Value
-                Nub.WindowLastRect = Last.Location
+                Nub.WindowLastRect = If(_InsidePos.ContainsKey(Window.Key), _InsidePos(Window.Key), Point.Empty)
                 _Nubs(Window.Key) = Nub
                 AddHandler Nub.FormClosed, Sub() _Nubs.Remove(Window.Key)
                 Nub.Show()

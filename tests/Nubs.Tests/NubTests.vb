@@ -73,6 +73,8 @@ Public Class NubTests
         Dim Window As Integer = OpenWindow("NubTest")
         Try
             Poll()
+            ' Dragged in steps: past the edge by less than the distance first, which is left alone.
+            Drag(Window, -20, 300)
             Drag(Window, -200, 300)
             Dim Nub As frmNub = OpenNubs()(Window)
             WaitUntilVisible(Window, False)
@@ -88,9 +90,13 @@ Public Class NubTests
             CarbonTests.Raise(Nub, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
             WaitUntilVisible(Window, True)
 
-            ' Shown and dragged past the edge again, it hides again.
-            Drag(Window, -120, 300)
+            ' Shown, moved, and dragged past another edge, it hides again and comes back where it was moved.
+            Drag(Window, 500, 400)
+            Drag(Window, SystemInformation.VirtualScreen.Right - 40, 400)
             WaitUntilVisible(Window, False)
+            CarbonTests.Raise(Nub, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+            WaitUntilVisible(Window, True)
+            Assert.Contains("Position: 500,400", Run("xdotool", "getwindowgeometry " & Window))
 
             ' Windows' move loop: the dragged tab stays on its edge, and keeps its thickness.
             Assert.Equal(New Integer() {0, 500, 29, 620}, SendRect(Nub, frmNub.WM_MOVING, New Integer() {40, 500, 100, 620}))
