@@ -137,7 +137,7 @@ Public Class CarbonColorDialog
         _ttHtml.Active = True
         _ttHtml.ShowAlways = True
         _ttHtml.AutomaticDelay = 0
-        _ttHtml.AutoPopDelay = 0
+        _ttHtml.AutoPopDelay = 5000
         _ttHtml.InitialDelay = 0
         _ttHtml.SetToolTip(Me.txtHTML, "Enter a valid Hex (HTML) Color and press Enter")
 

@@ -31,6 +31,13 @@ Public Class CarbonTests
         Dialog.LText.Text = "100"
         Assert.Equal(Color.Red.ToArgb(), Dialog.Color.ToArgb())
 
+        ' The mouse resting on the HTML box shows its tip; the dialog goes on.
+        Raise(Dialog.txtHTML, "OnMouseEnter", EventArgs.Empty)
+        Dim Rest As Date = Date.Now.AddMilliseconds(300)
+        Do While Date.Now < Rest
+            Application.DoEvents()
+        Loop
+
         Dialog.txtHTML.Text = "#00FF00"
         Raise(Dialog.txtHTML, "OnKeyDown", New KeyEventArgs(Keys.Enter))
         Assert.Equal(Color.Lime.ToArgb(), Dialog.Color.ToArgb())
