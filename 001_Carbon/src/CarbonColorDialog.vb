@@ -147,10 +147,11 @@ Public Class CarbonColorDialog
 
         ' The starting color comes from the Color property. Unset, _SetColor is Color.Empty, whose
         ' channels are 0, so the dialog opens on black. The base color is the same hue at full
-        ' saturation.
+        ' saturation and full value.
         Dim RGBC As New ColorConverter.RGB(_SetColor.R, _SetColor.G, _SetColor.B)
         Dim H As ColorConverter.HSV = ColorConverter.RGBtoHSV(RGBC)
         H.Saturation = 255
+        H.Value = 255
         ColorBar_ColorSelected(_SetColor, ColorConverter.HSVtoColor(H), cbColor.GetBrightColor(_SetColor))
         ChangeActualColor(_SetColor)
 

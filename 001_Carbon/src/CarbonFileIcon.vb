@@ -38,7 +38,7 @@ Public Class CarbonFileIcon
       Flags = Flags Or CType(IconSize, SHGFI)
 
       'Retrieve the file info
-      SHGetFileInfo(Path, MAX_PATH, FileInfo, _
+      SHGetFileInfo(Path, FILE_ATTRIBUTE_NORMAL, FileInfo, _
                      FileInfoSize, Flags)
 
       ' Stays zero when the shell finds no icon, which lets the extraction fallbacks below run.
@@ -51,17 +51,17 @@ Public Class CarbonFileIcon
     'Perhaps the file is not in the shell-managed filetypes, 
     'get the icon handle by extracting the icon directly from the file
     Dim largeIconHandle As New IntPtr(0)
-    ' When Extract is True, IconHandle was never assigned, so extraction always runs. The IconSize
-    ' value (LargeIcon 0, SmallIcon 1, Shell 2) is passed as the icon index.
+    ' When Extract is True, IconHandle was never assigned, so extraction always runs. It takes the
+    ' file's first icon (index 0) in both sizes and keeps the small one.
     If IconHandle.ToInt32() = 0 Then
 
       'Use ExtractIconEx to extract the icon handle
-      ExtractIconEx(Path, CInt(IconSize), largeIconHandle, IconHandle, 1)
+      ExtractIconEx(Path, 0, largeIconHandle, IconHandle, 1)
 
     End If
 
-    ' Maps Shell (2) to LargeIcon (0), so the ExtractIcon and ExtractAssociatedIcon calls below
-    ' receive index 0 instead of 2.
+    ' Maps Shell (4) to LargeIcon (0), so the ExtractIcon and ExtractAssociatedIcon calls below
+    ' receive index 0 instead of 4.
     If IconSize = CarbonFileIcon.IconSize.Shell Then IconSize = IconSize.LargeIcon
 
     'retrieve the icon handle by extracting the icon directly from 
@@ -77,16 +77,20 @@ Public Class CarbonFileIcon
     If IconHandle.ToInt32() = 0 Then IconHandle = CType(ExtractAssociatedIcon(0, Path, IconAssignedTo), IntPtr)
 
     'failed to get a handle for the icon so get the default application icon.
-    If IconHandle.ToInt32() = 0 Then IconHandle = CType(LoadIcon(0, CStr(IDI_APPLICATION)), IntPtr)
+    ' That stock icon is shared, so it is the one handle not destroyed below.
+    Dim SharedIcon As Boolean = (IconHandle.ToInt32() = 0)
+    If SharedIcon Then IconHandle = CType(LoadIcon(0, New IntPtr(IDI_APPLICATION)), IntPtr)
 
     ' The clone is taken before DestroyIcon below, so the returned Icon does not depend on the
-    ' structure's handle staying alive.
+    ' handles staying alive.
     Dim IconResult As System.Drawing.Icon = _
         CType(System.Drawing.Icon.FromHandle(IconHandle).Clone(), Drawing.Icon)
 
-    ' Releases the handle SHGetFileInfo placed in the structure. It is still zero when Extract is
-    ' True.
+    ' Releases the handles SHGetFileInfo placed in the structure and the extraction returned. The
+    ' structure's is still zero when Extract is True.
     DestroyIcon(FileInfo.hIcon)
+    DestroyIcon(largeIconHandle)
+    If Not SharedIcon AndAlso Not IconHandle.Equals(FileInfo.hIcon) Then DestroyIcon(IconHandle)
 
     ' The default empty SaveIconPath skips saving.
     If SaveIconPath.Equals(String.Empty) = False Then
@@ -154,9 +158,11 @@ Public Class CarbonFileIcon
     ' Copying into a Bitmap lets GetHicon be used for any Image the caller passes.
     Dim TempBitmap As New System.Drawing.Bitmap(SourceImage)
     Dim BitmapHandle As IntPtr = TempBitmap.GetHicon()
-    ' The Icon wraps the HICON created by GetHicon, which is separate from the bitmap, so the
-    ' bitmap can be disposed after this line.
-    Dim Result As System.Drawing.Icon = System.Drawing.Icon.FromHandle(BitmapHandle)
+    ' The Icon is a clone of the HICON created by GetHicon, so both that handle and the bitmap
+    ' can be released after this line.
+    Dim Result As System.Drawing.Icon = _
+        CType(System.Drawing.Icon.FromHandle(BitmapHandle).Clone(), System.Drawing.Icon)
+    DestroyIcon(BitmapHandle)
     If Not TempBitmap Is Nothing Then TempBitmap.Dispose()
     Return Result
   End Function
@@ -170,7 +176,7 @@ Public Class CarbonFileIcon
     ''' </summary>
     SmallIcon = CInt(SHGFI.SmallIcon)                                 '16x16
     LargeIcon = CInt(SHGFI.LargeIcon)                                '32x32
-    Shell = 2
+    Shell = CInt(SHGFI.ShellIconSize)
   End Enum
 
   Public Enum FolderIconType
@@ -247,7 +253,7 @@ Public Class CarbonFileIcon
       ByVal lpIconPath As String, ByRef lpiIcon As Int32) As Int32
 
   Private Declare Function LoadIcon Lib "user32.dll" Alias "LoadIconA" (ByVal hInstance As Int32, _
-      ByVal lpIconName As String) As Int32
+      ByVal lpIconName As IntPtr) As Int32
 
   Private Declare Function ExtractIconEx Lib "shell32.dll" Alias "ExtractIconExA" ( _
    ByVal lpszFile As String, _

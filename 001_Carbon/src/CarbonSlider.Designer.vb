@@ -7,6 +7,9 @@ Partial Class CarbonSlider
       If Not (components Is Nothing) Then
         components.Dispose()
       End If
+      _DarkPen.Dispose()
+      _LightPen.Dispose()
+      _HiLitePen.Dispose()
     End If
     MyBase.Dispose(disposing)
   End Sub

@@ -154,7 +154,7 @@ Public Class CarbonSlider
     Set(ByVal Value As Int32)
       _ArrowLeft = CInt(Value - 4)
       Invalidate()
-      RaiseEvent ValueChanged(Value)
+      RaiseEvent ValueChanged(Me.Value)
     End Set
   End Property
 

@@ -16,6 +16,8 @@ Partial Class ColorBar
       _Base = Nothing
       _Alpha.Dispose()
       _Alpha = Nothing
+      If Not _DropperCursor Is Nothing Then _DropperCursor.Dispose()
+      If Not Image Is Nothing Then Image.Dispose()
     End If
     MyBase.Dispose(disposing)
   End Sub

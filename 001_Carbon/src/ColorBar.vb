@@ -173,10 +173,11 @@ Public Class ColorBar
         ' GetPixel needs a Bitmap, and Image is typed as Image, so a copy is made.
         Dim DrawingBitmap As Bitmap = New Bitmap(Image)
         Try
-          ' The bounds allow X up to 202 and Y up to 19, but the bitmaps are 199x16. Points
-          ' outside them throw, the Catch discards the exception, and no event is raised.
+          ' The bounds allow X up to 202 and Y up to 19, but the bitmaps are 199x16, and _Base
+          ' lies two pixels up and left of where Image shows it. Points outside them throw, the
+          ' Catch discards the exception, and no event is raised.
           Dim ColorAtPoint As Color = DrawingBitmap.GetPixel(e.X, e.Y)
-          Dim BaseColor As Color = _Base.GetPixel(e.X, e.Y)
+          Dim BaseColor As Color = _Base.GetPixel(e.X - 2, e.Y - 2)
           Dim AlphaColor As Color = _Alpha.GetPixel(e.X, e.Y)
 
           If Not ColorAtPoint.Equals(Color.Transparent) And Not BaseColor.Equals(Color.Transparent) Then
@@ -204,7 +205,7 @@ Public Class ColorBar
       Dim DrawingBitmap As Bitmap = New Bitmap(Image)
       Try
         Dim ColorAtPoint As Color = DrawingBitmap.GetPixel(Local.X, Local.Y)
-        Dim BaseColor As Color = _Base.GetPixel(Local.X, Local.Y)
+        Dim BaseColor As Color = _Base.GetPixel(Local.X - 2, Local.Y - 2)
         Dim AlphaColor As Color = _Alpha.GetPixel(Local.X, Local.Y)
 
         If Not ColorAtPoint.Equals(Color.Transparent) And Not BaseColor.Equals(Color.Transparent) Then

@@ -24,6 +24,7 @@ Public Class ColorButton
     _ColorPanel.Height = Height - 8
     _ColorPanel.Width = _ColorPanel.Height
     _ColorPanel.Location = New Point(5, 4)
+    _ColorPanel.BackColor = _DialogColor
     Controls.Add(_ColorPanel)
   End Sub
 

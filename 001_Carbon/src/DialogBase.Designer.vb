@@ -1,5 +1,14 @@
 Partial Class DialogBase : Inherits Form
 
+    'Form overrides dispose to release the panel brush and pen made in Load.
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso Not (_PanelBrush Is Nothing) Then
+            _PanelBrush.Dispose()
+            _PanelPen.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
 #Region "Windows Form Designer generated code"
     Private Sub InitializeComponent()
         '

@@ -9,6 +9,7 @@ Partial Class FontButton : Inherits Button
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            If Not (_DialogFont Is Nothing) Then _DialogFont.Dispose()
         End If
         MyBase.Dispose(disposing)
     End Sub

@@ -13,9 +13,9 @@ Public Class FontButton
             Return _DialogFont
         End Get
         Set(ByVal Value As Font)
-            ' The previous DialogFont is disposed when replaced, so the setter takes ownership.
-            ' Value must not be Nothing.
-            If (Not _DialogFont Is Nothing) Then _DialogFont.Dispose()
+            ' The previous DialogFont is disposed when replaced by another, so the setter takes
+            ' ownership. Value must not be Nothing.
+            If (Not _DialogFont Is Nothing) AndAlso (Not _DialogFont Is Value) Then _DialogFont.Dispose()
             _DialogFont = Value
             ' Only the family and style come from Value. The size stays the button's current size,
             ' rounded to whole points.

@@ -75,6 +75,8 @@ Public Class CarbonTests
     Public Sub TheHslBoxesTakeNumbersUpToTheirMaximum()
         Dim Dialog As New CarbonColorDialog
         Dialog.Show()
+        ' Opened on black, the base colour is still the hue at full value.
+        Assert.Equal(Color.Red.ToArgb(), Dialog.pnlBaseColor.BackColor.ToArgb())
         Dialog.SText.Text = "150"
         Assert.Equal("100", Dialog.SText.Text)
         Dialog.LText.Text = "abc"
@@ -110,7 +112,9 @@ Public Class CarbonTests
         Assert.Equal(1.0F, Slider.Value)
         Raise(Slider, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 2, 4, 0))
         Assert.Equal(0.0F, Slider.Value)
-        Assert.Equal(New Single() {0.5F, 1.0F, 0.0F}, Values.ToArray())
+        ' Setting the thumb's pixel position reports the value it gives.
+        Slider.X = 58
+        Assert.Equal(New Single() {0.5F, 1.0F, 0.0F, 0.54F}, Values.ToArray())
     End Sub
 
 End Class
