@@ -83,8 +83,6 @@ Partial Public Class _Config
 
 #Region "Main form events"
 	Private Sub _Config_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-		If DialogResult = Windows.Forms.DialogResult.Cancel Then Exit Sub
-
 		' This is set before the bitmaps are released, so the handlers that test it stop drawing
 		' with disposed images.
 		_Closed = True
@@ -117,6 +115,9 @@ Partial Public Class _Config
 			Th.Dispose()
 			Th = Nothing
 		Next
+
+		_ThemeListTitleFont.Dispose()
+		_ThemeListSmallFont.Dispose()
 
 		' Passing -1 for both sizes asks Windows to trim the process working set.
 		SetProcessWorkingSetSize(Process.GetCurrentProcess.Handle, -1, -1)
@@ -157,6 +158,7 @@ Partial Public Class _Config
 		RegistryKeyPermissionCheck.ReadSubTree, Security.AccessControl.RegistryRights.ExecuteKey)
 
 		Dim sWallpaper As String = CStr(Reg.GetValue("Wallpaper"))
+		Reg.Close()
 
 		' With no wallpaper set, a 210x80 fill in the desktop colour stands in for it.
 		If (sWallpaper Is Nothing) OrElse (sWallpaper.Equals(String.Empty)) Then
@@ -170,7 +172,10 @@ Partial Public Class _Config
 			_WallpaperRect.Height = 80
 		Else
 			Dim fs As New FileStream(sWallpaper, FileMode.Open, FileAccess.Read)
-			_Wallpaper = CType(Image.FromStream(fs), Bitmap)
+			' GDI+ reads the stream for as long as the image lives, so a copy is kept instead.
+			Dim img As Image = Image.FromStream(fs)
+			_Wallpaper = New Bitmap(img)
+			img.Dispose()
 			fs.Close()
 			fs = Nothing
 
@@ -233,6 +238,7 @@ Partial Public Class _Config
 		_CheckHideIcon.Checked = NubsSettings.HideNubIcon
 		_TextDistance.Text = CStr(NubsSettings.NubDistance)
 
+		If (_ActiveTheme IsNot Nothing) Then _ActiveTheme.Dispose()
 		_ActiveTheme = ActiveTheme.Clone()
 	End Sub
 
@@ -344,6 +350,7 @@ Partial Public Class _Config
 
 		sb.Dispose()
 		sb = Nothing
+		strf.Dispose()
 
 		' The next paint reuses _NubImage until a selection, tint, font or colour change sets this
 		' again.
@@ -412,11 +419,13 @@ Partial Public Class _Config
 		NubsSettings.LoadOnStartup = _CheckStartup.Checked
 		NubsSettings.ShowWindowFocus = _CheckShowWin.Checked
 		NubsSettings.HideNubIcon = _CheckHideIcon.Checked
-		NubsSettings.NubDistance = CInt(_TextDistance.Text)
-		' The old font is released and the setting gets its own Font instead of the button's
-		' instance.
-		ThemeFont.Dispose()
+		' An emptied box leaves the previous distance in place.
+		If IsNumeric(_TextDistance.Text) Then NubsSettings.NubDistance = CInt(_TextDistance.Text)
+		' The setting gets its own Font instead of the button's instance. The old font is released
+		' only after that, since the button may still hold it.
+		Dim OldFont As Font = ThemeFont
 		ThemeFont = New Font(_ButtonThemeFont.SelectedFont, _ButtonThemeFont.SelectedFont.Style)
+		OldFont.Dispose()
 		ThemeFontColor = _ButtonFontColor.Color
 
 		' The setting gets a fresh clone, so the dialog's copy can be disposed with the other
@@ -480,7 +489,7 @@ Partial Public Class _Config
 		e.Graphics.DrawImage(Th.NubBottom, e.Bounds.X + 4I, e.Bounds.Y + 4 + sizTitle.Height + 3, Th.NubBottom.Width, Th.NubBottom.Height)
 
 		' The focus rectangle is drawn only when the item is focused and not selected.
-		If (e.State <> DrawItemState.Selected) AndAlso (e.State = DrawItemState.Focus) Then e.DrawFocusRectangle()
+		If ((e.State And DrawItemState.Selected) = 0) AndAlso ((e.State And DrawItemState.Focus) <> 0) Then e.DrawFocusRectangle()
 
 		sb.Dispose()
 		sb = Nothing

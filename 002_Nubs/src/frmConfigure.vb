@@ -136,18 +136,35 @@ Public Class frmConfigure
 
         k = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Control Panel\Desktop", Microsoft.Win32.RegistryKeyPermissionCheck.ReadSubTree, Security.AccessControl.RegistryRights.ExecuteKey)
         WallpaperFile = k.GetValue("Wallpaper")
+        k.Close()
 
-        StateObject = New FileStream(WallpaperFile, FileMode.Open)
-        _Wallpaper = System.Drawing.Image.FromStream(StateObject)
+        ' A plain colour desktop has no wallpaper file, and a 210x80 fill in the desktop colour
+        ' stands in for it.
+        If WallpaperFile = "" Then
+            _Wallpaper = New Bitmap(210, 80)
+            Dim g As Graphics = Graphics.FromImage(_Wallpaper)
+            g.FillRectangle(SystemBrushes.Desktop, 0, 0, 210, 80)
+            g.Dispose()
 
-        StateObject.Close()
-        StateObject = Nothing
+            _WallpaperRect.Width = 210
+            _WallpaperRect.Height = 80
+        Else
+            ' The file is only read, and the image is copied, since GDI+ reads the stream for as
+            ' long as the image lives.
+            StateObject = New FileStream(WallpaperFile, FileMode.Open, FileAccess.Read)
+            Dim StreamImage As Image = System.Drawing.Image.FromStream(StateObject)
+            _Wallpaper = New Bitmap(StreamImage)
+            StreamImage.Dispose()
 
-        ' The scale fits the full wallpaper height into 160 px, but only the upper half is shown.
-        ' For example, 1920x1080 gives a factor of about 0.148, which makes a 284x80 rectangle.
-        ScaleFactor = 160.0F / _Wallpaper.Height
-        _WallpaperRect.Width = _Wallpaper.Width * ScaleFactor
-        _WallpaperRect.Height = _Wallpaper.Height * ScaleFactor / 2
+            StateObject.Close()
+            StateObject = Nothing
+
+            ' The scale fits the full wallpaper height into 160 px, but only the upper half is shown.
+            ' For example, 1920x1080 gives a factor of about 0.148, which makes a 284x80 rectangle.
+            ScaleFactor = 160.0F / _Wallpaper.Height
+            _WallpaperRect.Width = _Wallpaper.Width * ScaleFactor
+            _WallpaperRect.Height = _Wallpaper.Height * ScaleFactor / 2
+        End If
 
         ' The preview sits centred, 14 px above the panel's bottom edge. For example, in a 366x320
         ' panel a 284x80 preview lands at (41, 226).
@@ -164,7 +181,8 @@ Public Class frmConfigure
         _ButtonFontColor.Top = _ButtonFont.Top
         _CheckColorize.Top = _ButtonFont.Top
 
-        _ButtonFont.DialogFont = ThemeFont
+        ' The button disposes the font it holds when another is chosen, so it gets its own copy.
+        _ButtonFont.DialogFont = ThemeFont.Clone
         _ButtonFontColor.DialogColor = ThemeFontColor
 
         LoadThemes()
@@ -251,6 +269,7 @@ Public Class frmConfigure
         _CheckStartup.Checked = NubsSettings.LoadOnStartup
         _CheckShowWin.Checked = NubsSettings.ShowWindowFocus
         _TextDistance.Text = NubsSettings.NubDistance
+        If Not _ActiveTheme Is Nothing Then _ActiveTheme.Dispose()
         _ActiveTheme = ActiveTheme.Clone
     End Sub
 
@@ -310,6 +329,9 @@ Public Class frmConfigure
                 t.Dispose()
                 t = Nothing
             Next
+
+            _ThemeListTitleFont.Dispose()
+            _ThemeListSmallFont.Dispose()
 
             ' Passing -1 for both sizes asks Windows to trim the process working set once the
             ' bitmaps are released.
@@ -392,6 +414,7 @@ Public Class frmConfigure
         e.Graphics.DrawString(_ActiveTheme.Name, _ButtonFont.DialogFont, b, New Rectangle(_ActiveTheme.TextBottomRect.X + X, _ActiveTheme.TextBottomRect.Y + Y, _ActiveTheme.TextBottomRect.Width, _ActiveTheme.TextBottomRect.Height), s)
         b.Dispose()
         b = Nothing
+        s.Dispose()
 
         _RefreshNub = False
     End Sub
@@ -446,8 +469,8 @@ Public Class frmConfigure
 
         e.Graphics.DrawImage(Theme.NubBottom, e.Bounds.X + 4, e.Bounds.Y + 4 + NameSize.Height + 3, Theme.NubBottom.Width, Theme.NubBottom.Height)
 
-        If e.State <> DrawItemState.Selected Then
-            If e.State = DrawItemState.Focus Then
+        If (e.State And DrawItemState.Selected) = 0 Then
+            If (e.State And DrawItemState.Focus) <> 0 Then
                 e.DrawFocusRectangle()
             End If
         End If

@@ -79,12 +79,15 @@ Public Class OptionsTests
         ' Mono's Startup folder is "", so the link lands beside the program as "\Nubs.lnk".
         Assert.True(File.Exists(Path.Combine(ApplicationPath, "\Nubs.lnk")))
 
+        ' An emptied distance box keeps the distance.
         Options = New _Config
         Options.Show()
         Options._CheckStartup.Checked = False
+        Options._TextDistance.Text = ""
         Options.DialogResult = DialogResult.OK
         Options.Close()
         Assert.False(File.Exists(Path.Combine(ApplicationPath, "\Nubs.lnk")))
+        Assert.Equal(35, NubsSettings.NubDistance)
     End Sub
 
     <Fact>
@@ -162,6 +165,16 @@ Public Class OptionsTests
         Assert.False(NubsSettings.EdgeBottom)
         Assert.Equal(12, NubsSettings.NubDistance)
         Assert.Equal("Slate", ActiveTheme.Name)
+
+        ' A plain colour desktop has no wallpaper; a font chosen and then cancelled leaves the
+        ' nubs' font usable.
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Control Panel\Desktop").SetValue("Wallpaper", "")
+        Options = New frmConfigure
+        Options.Show()
+        Options._ButtonFont.DialogFont = New Font("Tahoma", 9.0!)
+        Options.cmdCancel.PerformClick()
+        Options.Close()
+        Assert.True(ThemeFont.Height > 0)
     End Sub
 
 End Class
