@@ -12,7 +12,7 @@ Public Class FileIcon
     Const FILE_ATTRIBUTE_DIRECTORY = &H10
     Const FILE_ATTRIBUTE_NORMAL = &H80
     Const IDI_APPLICATION = 32512
-    <StructLayout(LayoutKind.Sequential)> _
+    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Auto)> _
     Private Structure SHFILEINFO
 
         Sub New(ByVal B As Boolean)
@@ -26,9 +26,9 @@ Public Class FileIcon
         Dim hIcon As IntPtr    '  : icon
         Dim iIcon As Integer   '  : icon index
         Dim dwAttributes As Integer  '  : SFGAO_ flags
-        <MarshalAsAttribute(UnmanagedType.LPStr)> _
+        <MarshalAsAttribute(UnmanagedType.ByValTStr, SizeConst:=260)> _
          Public szDisplayName As String '  : Display name (or path)
-        <MarshalAsAttribute(UnmanagedType.LPStr)> _
+        <MarshalAsAttribute(UnmanagedType.ByValTStr, SizeConst:=80)> _
          Public szTypeName As String  '  : Type name
     End Structure
 
@@ -43,10 +43,10 @@ Public Class FileIcon
 
     Private Declare Function ExtractAssociatedIcon Lib "shell32.dll" Alias "ExtractAssociatedIconA" (ByVal hInst As Integer, ByVal lpIconPath As String, ByRef lpiIcon As Integer) As Integer ' or path to .ico file
 
-    Private Declare Function LoadIcon Lib "user32.dll" Alias "LoadIconA" (ByVal hInstance As Integer, ByVal lpIconName As String) As Integer
+    Private Declare Function LoadIcon Lib "user32.dll" Alias "LoadIconA" (ByVal hInstance As Integer, ByVal lpIconName As IntPtr) As Integer
 
     Private Declare Function ExtractIconEx Lib "shell32.dll" Alias "ExtractIconExA" ( _
-    ByVal lpszFile As String, ByVal nIconIndex As Integer, ByRef phiconLarge As Integer, ByRef phiconSmall As IntPtr, ByVal nIcons As Integer) As Integer
+    ByVal lpszFile As String, ByVal nIconIndex As Integer, ByRef phiconLarge As IntPtr, ByRef phiconSmall As IntPtr, ByVal nIcons As Integer) As Integer
 
     Private Declare Auto Function DestroyIcon Lib "User32.dll" (ByVal hIcon As IntPtr) As Integer
 
@@ -69,7 +69,7 @@ Public Class FileIcon
     Public Enum IconSize As Integer
         SmallIcon = SHGFI.SMALLICON
         LargeIcon = SHGFI.LARGEICON
-        Shell = 2
+        Shell = SHGFI.SHELLICONSIZE
     End Enum
 
     <Flags()> _
@@ -126,6 +126,7 @@ Public Class FileIcon
         Dim hIcon As IntPtr
         Dim shfi As New SHFILEINFO(True)
         Dim hImg As IntPtr = New IntPtr(0)
+        Dim Stock As Boolean
         Dim fs As IO.FileStream
         num = Marshal.SizeOf(shfi)
         ' USEFILEATTRIBUTES makes the shell go by the name and the passed attributes, so Path need
@@ -138,20 +139,26 @@ Public Class FileIcon
         End If
         ' With Extract set, the shell lookup is skipped and this is the first attempt.
         If hIcon.ToInt32 = 0 Then
-            ExtractIconEx(Path, IconSize, hImg, hIcon, 1)
+            ExtractIconEx(Path, 0, hImg, hIcon, 1)
         End If
         If hIcon.ToInt32 = 0 Then
             hIcon = ExtractIcon(0, Path, 1)
+            ' 1 means Path is no executable, icon or library, so no icon.
+            If hIcon.ToInt32 = 1 Then hIcon = IntPtr.Zero
         End If
         If hIcon.ToInt32 = 0 Then
             hIcon = ExtractAssociatedIcon(0, Path, 0)
         End If
         If hIcon.ToInt32 = 0 Then
-            hIcon = LoadIcon(0, IDI_APPLICATION)
+            hIcon = LoadIcon(0, New IntPtr(IDI_APPLICATION))
+            Stock = True
         End If
         ' Icon.FromHandle does not own the handle, so a clone is returned instead of the wrapper.
         sysIcon = CType(Icon.FromHandle(hIcon).Clone(), Icon)
-        DestroyIcon(shfi.hIcon)
+        ' The stock icon is shared and stays; the shell's or extracted ones, and the large one
+        ' ExtractIconEx gives too, are destroyed.
+        If Not Stock Then DestroyIcon(hIcon)
+        DestroyIcon(hImg)
         ' An empty SaveIconPath means the icon is not saved.
         If Not SaveIconPath.Equals(String.Empty) Then
             fs = New IO.FileStream(SaveIconPath, IO.FileMode.Create)
@@ -198,11 +205,14 @@ Public Class FileIcon
 #Region " ImageToIcon "
 
     ''' <summary>
-    ''' The Bitmap copy is disposed after its HICON is taken; the returned Icon wraps that HICON.
+    ''' The Bitmap copy is disposed after its HICON is taken; the returned Icon is a clone, and the
+    ''' HICON is destroyed.
     ''' </summary>
     Public Shared Function ImageToIcon(ByVal SourceImage As Image) As Icon
         Dim Img As Bitmap = New Bitmap(SourceImage)
-        ImageToIcon = Icon.FromHandle(Img.GetHicon)
+        Dim hIcon As IntPtr = Img.GetHicon
+        ImageToIcon = CType(Icon.FromHandle(hIcon).Clone(), Icon)
+        DestroyIcon(hIcon)
         If Not Img Is Nothing Then
             Img.Dispose()
         End If

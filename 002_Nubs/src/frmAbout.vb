@@ -146,7 +146,7 @@ Public Class frmAbout
     ''' <summary>
     ''' Repaints the whole composite and pushes it to the screen. A window updated this way gets no
     ''' normal painting of its child controls, so the text box is shown only through the snapshot
-    ''' taken here. Does nothing before Load.
+    ''' taken here. Does nothing before Load or after closing.
     ''' </summary>
     Public Overridable Sub UpdateWindow()
         If _MemoryBitmap Is Nothing Then
@@ -232,6 +232,16 @@ Public Class frmAbout
         _MemoryBitmap = New Bitmap(Width, Height, Imaging.PixelFormat.Format32bppArgb)
 
         UpdateWindow()
+    End Sub
+
+    ''' <summary>
+    ''' Load makes both bitmaps anew each time the box is shown, so closing releases them.
+    ''' </summary>
+    Private Sub frmAbout_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        _MemoryBitmap.Dispose()
+        _MemoryBitmap = Nothing
+        _BackgroundBitmap.Dispose()
+        _BackgroundBitmap = Nothing
     End Sub
 
     ''' <summary>

@@ -313,11 +313,12 @@ Public Class frmNub
     If _PreloadClose = False Then
       _ShowHideThread = New Thread(AddressOf Me.ShowWindow)
       _ShowHideThread.Start()
-      _NubLeft.Dispose()
+      ' A recover-mode tab never loaded its graphics.
+      If _NubLeft IsNot Nothing Then _NubLeft.Dispose()
       _NubLeft = Nothing
-      _NubRight.Dispose()
+      If _NubRight IsNot Nothing Then _NubRight.Dispose()
       _NubRight = Nothing
-      _NubFill.Dispose()
+      If _NubFill IsNot Nothing Then _NubFill.Dispose()
       _NubFill = Nothing
     End If
 
@@ -467,11 +468,13 @@ Public Class frmNub
       If _WindowVisible Then
         _ItemShow.Visible = True
         _ItemHide.Visible = False
-        HideWindow()
+        _ShowHideThread = New Thread(AddressOf Me.HideWindow)
+        _ShowHideThread.Start()
       Else
         _ItemShow.Visible = False
         _ItemHide.Visible = True
-        ShowWindow()
+        _ShowHideThread = New Thread(AddressOf Me.ShowWindow)
+        _ShowHideThread.Start()
       End If
     End If
 
@@ -604,7 +607,7 @@ Public Class frmNub
               ' Any resize drag is forced back to the thickness of one end cap, so only the length
               ' drawn by DrawNub counts.
               .Top = _RectScreen.Top
-              .Bottom = _NubLeft.Height
+              .Bottom = .Top + _NubLeft.Height
             Case NUB_MODE.Bottom
               .Bottom = .Top + _NubLeft.Height
             Case NUB_MODE.Left, NUB_MODE.Right
@@ -629,7 +632,7 @@ Public Class frmNub
               .Bottom = .Top + Me.Height
             Case NUB_MODE.Top
               .Top = _RectScreen.Top
-              .Bottom = _NubLeft.Height
+              .Bottom = .Top + _NubLeft.Height
             Case NUB_MODE.Left
               .Left = _RectScreen.Left
               .Right = _RectScreen.Left + _NubLeft.Width
@@ -686,6 +689,10 @@ Public Class frmNub
       Return pm.FileName
     Catch ex As InvalidOperationException
       Return String.Empty
+    Catch ex As ArgumentException
+      Return String.Empty
+    Catch ex As Win32Exception
+      Return String.Empty
     Finally
       If p IsNot Nothing Then p.Dispose()
       If pm IsNot Nothing Then pm.Dispose()
@@ -734,7 +741,7 @@ Public Class frmNub
         RectFMiddle.X = -1 * RectFMiddle.X
         RectFRight.X = -1 * RectFRight.X
       Case NUB_MODE.Left, NUB_MODE.Right
-        _NubFill = New Bitmap(29, 87, Imaging.PixelFormat.Format32bppArgb)
+        _NubFill = New Bitmap(CInt(RectFMiddle.Width), CInt(RectFMiddle.Height), Imaging.PixelFormat.Format32bppArgb)
         RectFMiddle.Y = -1 * RectFMiddle.Y
         RectFRight.Y = -1 * RectFRight.Y
     End Select
@@ -792,8 +799,8 @@ Public Class frmNub
         If TextRectangle.Width > ActiveTheme.TextTopRect.Width Then TextRectangle.Width = ActiveTheme.TextTopRect.Width
 
       Case NUB_MODE.Left
-        If Not ActiveTheme.TextLeftRect = ActiveTheme.HorzMiddleRect Then
-          Dim y As Integer = ActiveTheme.TextLeftRect.Y - ActiveTheme.HorzMiddleRect.Y
+        If Not ActiveTheme.TextLeftRect = ActiveTheme.VertMiddleRect Then
+          Dim y As Integer = ActiveTheme.TextLeftRect.Y - ActiveTheme.VertMiddleRect.Y
           If y < 0 Then nFill += y
         End If
 
@@ -801,8 +808,8 @@ Public Class frmNub
         If TextRectangle.Width > ActiveTheme.TextLeftRect.Height Then TextRectangle.Width = ActiveTheme.TextLeftRect.Height
 
       Case NUB_MODE.Right
-        If Not ActiveTheme.TextRightRect = ActiveTheme.HorzMiddleRect Then
-          Dim y As Integer = ActiveTheme.TextRightRect.Y - ActiveTheme.HorzMiddleRect.Y
+        If Not ActiveTheme.TextRightRect = ActiveTheme.VertMiddleRect Then
+          Dim y As Integer = ActiveTheme.TextRightRect.Y - ActiveTheme.VertMiddleRect.Y
           If y < 0 Then nFill += y
         End If
 

@@ -132,6 +132,7 @@ Module modMain
             Dim Att As New ImageAttributes()
             Att.SetColorMatrix(CM)
             G.DrawImage(source, New Rectangle(0, 0, source.Width, source.Height), 0, 0, source.Width, source.Height, GraphicsUnit.Pixel, Att)
+            Att.Dispose()
             G.Dispose()
             source.Dispose()
             Return bmp
@@ -230,11 +231,13 @@ Module modMain
 
         Try
 
-            bmd = bmp.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), ImageLockMode.ReadWrite, bmp.PixelFormat)
+            bmd = bmp.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), ImageLockMode.ReadWrite, PixelFormat.Format32bppArgb)
             bmBits = bmd.Scan0
         Catch e1 As ArgumentException
+            bmp.Dispose()
             Return CType(TargetImage, Bitmap)
         Catch e2 As Exception
+            bmp.Dispose()
             Return CType(TargetImage, Bitmap)
         End Try
 
@@ -271,7 +274,7 @@ Module modMain
                 Pixels(pos) = hslrgb.Blue
                 Pixels(pos + 1) = hslrgb.Green
                 Pixels(pos + 2) = hslrgb.Red
-                ' Steps 4 bytes per pixel, matching the 32bpp layout.
+                ' Steps 4 bytes per pixel, matching the 32bpp ARGB layout the bits are locked in.
                 pos += 4
             Next
         Next

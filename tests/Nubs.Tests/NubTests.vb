@@ -102,11 +102,23 @@ Public Class NubTests
             Assert.Equal(New Integer() {0, 500, 29, 620}, SendRect(Nub, frmNub.WM_MOVING, New Integer() {40, 500, 100, 620}))
             Assert.Equal(New Integer() {0, 500, 29, 700}, SendRect(Nub, &H214, New Integer() {0, 500, 200, 700}))
 
+            ' A theme's own fill sets the length of a vertical tab: caps and fill of 20 each here.
+            ThemeTests.WriteTheme("Slim")
+            ActiveTheme = LoadTheme(New FileInfo(Path.Combine(ThemeDir, "Slim.nub")))
+            Nub.RefreshTheme()
+            Assert.Equal(60, Nub.Height)
+
             ' Exit brings every nubbed window back.
             GetType(modMain).GetField("_TrayIcon", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, New NotifyIcon)
             GetType(modMain).GetMethod("Exit_Click", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, New Object() {Nothing, EventArgs.Empty})
             WaitUntilVisible(Window, True)
             Assert.Empty(OpenNubs())
+
+            ' A tab made only to recover a window shows it and closes.
+            Dim Recover As New frmNub(True) With {.WindowHandle = New IntPtr(Window)}
+            Recover.Show()
+            Recover.RecoverWindow()
+            Assert.True(Recover.IsDisposed)
         Finally
             Run("xdotool", "search --name NubTest windowkill")
         End Try

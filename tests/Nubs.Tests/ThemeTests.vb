@@ -68,12 +68,19 @@ Public Class ThemeTests
         Picture.SetPixel(1, 0, Color.FromArgb(20, 60, 90))
         Dim Brightness() As Single = {0.299 * 200 + 0.587 * 180 + 0.114 * 40, 0.299 * 20 + 0.587 * 60 + 0.114 * 90}
 
-        Dim Tinted As Bitmap = ColorizeImage(ImageGrayscale(Picture), Color.FromArgb(40, 160, 40))
-        For x As Integer = 0 To 1
-            Dim c As Color = Tinted.GetPixel(x, 0)
-            Assert.InRange(c.GetHue(), 118.0F, 122.0F)
-            Assert.InRange(c.GetSaturation(), 0.55F, 0.65F)
-            Assert.InRange(c.GetBrightness() * 255, Brightness(x) - 2, Brightness(x) + 2)
+        ' The gray picture, and a copy of it at 96 DPI in 24 bits a pixel, are tinted alike.
+        Dim Gray As Bitmap = ImageGrayscale(Picture)
+        Dim Rgb As New Bitmap(2, 1, Imaging.PixelFormat.Format24bppRgb)
+        Rgb.SetResolution(96, 96)
+        Rgb.SetPixel(0, 0, Gray.GetPixel(0, 0))
+        Rgb.SetPixel(1, 0, Gray.GetPixel(1, 0))
+        For Each Tinted As Bitmap In {ColorizeImage(Rgb, Color.FromArgb(40, 160, 40)), ColorizeImage(Gray, Color.FromArgb(40, 160, 40))}
+            For x As Integer = 0 To 1
+                Dim c As Color = Tinted.GetPixel(x, 0)
+                Assert.InRange(c.GetHue(), 118.0F, 122.0F)
+                Assert.InRange(c.GetSaturation(), 0.55F, 0.65F)
+                Assert.InRange(c.GetBrightness() * 255, Brightness(x) - 2, Brightness(x) + 2)
+            Next
         Next
     End Sub
 
