@@ -67,6 +67,8 @@ Public Class CarbonFileIcon
     'retrieve the icon handle by extracting the icon directly from 
     'the file. Use ExtractIcon. 
     If IconHandle.ToInt32() = 0 Then IconHandle = CType(ExtractIcon(0, Path, CInt(IconSize)), IntPtr)
+    ' 1 means Path is no executable, icon or library, so no icon.
+    If IconHandle.ToInt32() = 1 Then IconHandle = IntPtr.Zero
 
     ' ExtractAssociatedIcon takes this argument ByRef, so a separate variable receives anything
     ' the API writes back, and IconSize is left untouched.
@@ -198,13 +200,13 @@ Public Class CarbonFileIcon
   ''' <summary>
   ''' Sequential layout keeps the fields in the order SHGetFileInfo writes them.
   ''' </summary>
-  <StructLayout(LayoutKind.Sequential)> _
+  <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Auto)> _
   Private Structure SHFILEINFO
     Public hIcon As IntPtr
     Public iIcon As Int32
     Public dwAttributes As Int32
-    <MarshalAs(UnmanagedType.LPStr)> Public szDisplayName As String
-    <MarshalAs(UnmanagedType.LPStr)> Public szTypeName As String
+    <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260)> Public szDisplayName As String
+    <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=80)> Public szTypeName As String
     ''' <summary>
     ''' The Boolean is ignored. It exists only because a structure cannot declare a parameterless
     ''' constructor.
@@ -258,7 +260,7 @@ Public Class CarbonFileIcon
   Private Declare Function ExtractIconEx Lib "shell32.dll" Alias "ExtractIconExA" ( _
    ByVal lpszFile As String, _
    ByVal nIconIndex As Int32, _
-   ByRef phiconLarge As Int32, _
+   ByRef phiconLarge As IntPtr, _
    ByRef phiconSmall As IntPtr, _
    ByVal nIcons As Int32 _
   ) As Int32

@@ -134,7 +134,7 @@ Public Class FileIcon
         flags = SHGFI.ICON Or SHGFI.USEFILEATTRIBUTES
         If Not Extract Then
             flags = flags Or IconSize
-            SHGetFileInfo(Path, MAX_PATH, shfi, num, flags)
+            SHGetFileInfo(Path, FILE_ATTRIBUTE_NORMAL, shfi, num, flags)
             hIcon = shfi.hIcon
         End If
         ' With Extract set, the shell lookup is skipped and this is the first attempt.
