@@ -64,7 +64,6 @@ Partial Public Class _Config
 
 		Me.Icon = My.Resources.NubsTray
 
-		Dim s As String = "Nubs Version " & Application.ProductVersion
 		AddTrayLabel("About Nubs", "aboutnubs")
 
 		Dim General As New ConfigDialog.ConfigPage("General", My.Resources.NubsGeneral, _PageGeneral)
@@ -180,7 +179,7 @@ Partial Public Class _Config
 			fs = Nothing
 
 			' Scale to 160 px high, then halve, because only the top half of the wallpaper is
-			' drawn at 663. For example, 1920x1080 gives a factor of about 0.148 and a 284x80
+			' drawn in _PanelThemes_Paint. For example, 1920x1080 gives a factor of about 0.148 and a 284x80
 			' frame, the same height as the 210x80 fallback.
 			Dim dblScaleFactor As Single = 160 / CSng(_Wallpaper.Height)
 			_WallpaperRect.Width = CInt(_Wallpaper.Width * dblScaleFactor)
@@ -214,7 +213,7 @@ Partial Public Class _Config
 
 	Private Sub _Config_TrayLabelClick(ByVal ID As String) Handles Me.TrayLabelClick
 		Select Case ID
-			Case "aboutnubs" : Dim About As New frmAbout : frmAbout.ShowDialog()
+			Case "aboutnubs" : frmAbout.ShowDialog()
 			Case "checkforupdates"
 		End Select
 	End Sub
@@ -436,7 +435,7 @@ Partial Public Class _Config
 			ActiveTheme = _ActiveTheme.Clone()
 
 			' Each edge is converted to grayscale and then tinted, the same two steps the preview
-			' uses at 692-693, so the saved nubs match what was shown.
+			' uses in _PanelThemes_Paint, so the saved nubs match what was shown.
 			If NubsSettings.ColorizeNubs Then
 				Me.Cursor = Cursors.WaitCursor
 
@@ -479,7 +478,7 @@ Partial Public Class _Config
 		e.Graphics.DrawString(Th.Name, _ThemeListTitleFont, sb, e.Bounds.X + 4, e.Bounds.Y + 4)
 		e.Graphics.DrawString("v " & Th.Version, _ThemeListSmallFont, sb, e.Bounds.X + 4 + sizTitle.Width + 10, e.Bounds.Y + 4)
 		' The author and date sit to the right of the nub thumbnail, which is drawn under the
-		' title at 837.
+		' title below.
 		e.Graphics.DrawString(Th.Author, _ThemeListSmallFont, sb, e.Bounds.X + 4 + Th.NubBottom.Width + 10, e.Bounds.Y + 4 + sizTitle.Height + 3)
 
 		If Th.DateAdded <> Nothing Then

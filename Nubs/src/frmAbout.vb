@@ -300,10 +300,7 @@ Public Class frmAbout
         Try
             Dim ThisAsm As Assembly = Assembly.GetCallingAssembly()
 
-            Dim AsmName As String = "Nubs"
-            AsmName = AsmName.Replace(" ", "_")
-
-            Dim str As Stream = CType(ThisAsm.GetManifestResourceStream(AsmName & "." & FileName), Stream)
+            Dim str As Stream = ThisAsm.GetManifestResourceStream("Nubs." & FileName)
 
             If Not (str Is Nothing) Then
 

@@ -129,7 +129,7 @@ Public Class frmConfigure
         _CheckRight.Top = VTop
         _CheckLeft.Top = VTop
 
-        Dim StateObject As FileStream
+        Dim WallpaperStream As FileStream
         Dim k As Microsoft.Win32.RegistryKey
         Dim WallpaperFile As String
         Dim ScaleFactor As Single
@@ -151,13 +151,13 @@ Public Class frmConfigure
         Else
             ' The file is only read, and the image is copied, since GDI+ reads the stream for as
             ' long as the image lives.
-            StateObject = New FileStream(WallpaperFile, FileMode.Open, FileAccess.Read)
-            Dim StreamImage As Image = System.Drawing.Image.FromStream(StateObject)
+            WallpaperStream = New FileStream(WallpaperFile, FileMode.Open, FileAccess.Read)
+            Dim StreamImage As Image = System.Drawing.Image.FromStream(WallpaperStream)
             _Wallpaper = New Bitmap(StreamImage)
             StreamImage.Dispose()
 
-            StateObject.Close()
-            StateObject = Nothing
+            WallpaperStream.Close()
+            WallpaperStream = Nothing
 
             ' The scale fits the full wallpaper height into 160 px, but only the upper half is shown.
             ' For example, 1920x1080 gives a factor of about 0.148, which makes a 284x80 rectangle.

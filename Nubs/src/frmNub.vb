@@ -145,7 +145,7 @@ Public Class frmNub
 
 #End Region
 
-  Public Property WindowLastRect() As Point
+  Public Property WindowLastPos() As Point
     Get
       Return _WindowLastPos
     End Get
@@ -159,8 +159,8 @@ Public Class frmNub
 
       ' The flag drops exactly one incoming value and then clears itself. HideWindow raises it
       ' before moving and minimizing the window, so that move is not kept as the restore position.
-      If _BlockLastRectChange Then
-        _BlockLastRectChange = False
+      If _BlockLastPosChange Then
+        _BlockLastPosChange = False
       Else
         _WindowLastPos = value
       End If
@@ -192,7 +192,7 @@ Public Class frmNub
     End Set
   End Property
 
-  Private _BlockLastRectChange As Boolean
+  Private _BlockLastPosChange As Boolean
   Private _NubLeft As Bitmap, _NubRight As Bitmap, _NubFill As Bitmap
   Private _LayeredWindow As Boolean
   Private _NubDisposed As Boolean
@@ -599,9 +599,9 @@ Public Class frmNub
         ' Prevent user resizing (maybe this isn't the most efficient method?)
         If _Loading Then Exit Select
 
-        ' Gets the windowPos structure. If it returns nothing, "rect" is initialized
-        Dim reg As WM_MOVINGRECT = CType(m.GetLParam(GetType(WM_MOVINGRECT)), WM_MOVINGRECT)
-        With reg
+        ' The rectangle Windows proposes; the changed one is written back below.
+        Dim MovingRect As WM_MOVINGRECT = CType(m.GetLParam(GetType(WM_MOVINGRECT)), WM_MOVINGRECT)
+        With MovingRect
           Select Case _NubMode
             Case NUB_MODE.Top
               ' Any resize drag is forced back to the thickness of one end cap, so only the length
@@ -615,15 +615,15 @@ Public Class frmNub
           End Select
         End With
 
-        System.Runtime.InteropServices.Marshal.StructureToPtr(reg, m.LParam, True)
+        System.Runtime.InteropServices.Marshal.StructureToPtr(MovingRect, m.LParam, True)
 
       Case WM_MOVING
         ' Force Nub in bounds and prevent horizontal movement
         _TriggerMouseSequence = False
 
-        ' Gets the windowPos structure. If it returns nothing, "rect" is initialized
-        Dim reg As WM_MOVINGRECT = CType(m.GetLParam(GetType(WM_MOVINGRECT)), WM_MOVINGRECT)
-        With reg
+        ' The rectangle Windows proposes; the changed one is written back below.
+        Dim MovingRect As WM_MOVINGRECT = CType(m.GetLParam(GetType(WM_MOVINGRECT)), WM_MOVINGRECT)
+        With MovingRect
           Select Case _NubMode
             ' The coordinate across the edge is forced back to the edge each time. The coordinate
             ' along the edge is kept from the drag, so the tab slides but cannot leave its edge.
@@ -642,7 +642,7 @@ Public Class frmNub
           End Select
         End With
 
-        System.Runtime.InteropServices.Marshal.StructureToPtr(reg, m.LParam, True)
+        System.Runtime.InteropServices.Marshal.StructureToPtr(MovingRect, m.LParam, True)
 
       Case Else
 
@@ -659,9 +659,7 @@ Public Class frmNub
     Try
 
       Dim myAssembly As Assembly = Assembly.GetCallingAssembly()
-      Dim AppName As String = "Nubs"
-      AppName = AppName.Replace(" ", "_")
-      Dim str As Stream = myAssembly.GetManifestResourceStream(AppName & "." & FileName)
+      Dim str As Stream = myAssembly.GetManifestResourceStream("Nubs." & FileName)
       If str IsNot Nothing Then
         Return New Bitmap(str)
       End If
@@ -823,17 +821,17 @@ Public Class frmNub
     g.TextContrast = 12
     Dim sbFont As New SolidBrush(ThemeFontColor)
 
-    Dim x01, y01 As Integer
+    Dim TextX, TextY As Integer
     Select Case _NubMode
       Case NUB_MODE.Top, NUB_MODE.Bottom
 
         Select Case _NubMode
           Case NUB_MODE.Bottom
-            x01 = (ActiveTheme.TextBottomRect.X)
-            y01 = (ActiveTheme.TextBottomRect.Y)
+            TextX = ActiveTheme.TextBottomRect.X
+            TextY = ActiveTheme.TextBottomRect.Y
           Case NUB_MODE.Top
-            x01 = (ActiveTheme.TextTopRect.X)
-            y01 = (ActiveTheme.TextTopRect.Y)
+            TextX = ActiveTheme.TextTopRect.X
+            TextY = ActiveTheme.TextTopRect.Y
         End Select
 
         ' The fill never exceeds the fill bitmap. For example, caps of 10 and 12 with a fill of 80
@@ -845,17 +843,17 @@ Public Class frmNub
         g.DrawImage(_NubFill, ActiveTheme.HorzMiddleRect.X, ActiveTheme.HorzMiddleRect.Y, nFill, _NubFill.Height)
         ' The right cap starts where the shortened fill ends, not at its theme position.
         g.DrawImage(_NubRight, ActiveTheme.HorzMiddleRect.X + nFill, ActiveTheme.HorzRightRect.Y, _NubRight.Width, _NubRight.Height)
-        g.DrawString(_WindowText, ThemeFont, sbFont, New Rectangle(x01, y01, CInt(TextRectangle.Width), CInt(TextRectangle.Height)), sf)
+        g.DrawString(_WindowText, ThemeFont, sbFont, New Rectangle(TextX, TextY, CInt(TextRectangle.Width), CInt(TextRectangle.Height)), sf)
 
       Case NUB_MODE.Left, NUB_MODE.Right
 
         Select Case _NubMode
           Case NUB_MODE.Left
-            x01 = (ActiveTheme.TextLeftRect.X)
-            y01 = (ActiveTheme.TextLeftRect.Y)
+            TextX = ActiveTheme.TextLeftRect.X
+            TextY = ActiveTheme.TextLeftRect.Y
           Case NUB_MODE.Right
-            x01 = (ActiveTheme.TextRightRect.X)
-            y01 = (ActiveTheme.TextRightRect.Y)
+            TextX = ActiveTheme.TextRightRect.X
+            TextY = ActiveTheme.TextRightRect.Y
         End Select
 
         If nFill > _NubFill.Height Then nFill = _NubFill.Height
@@ -868,7 +866,7 @@ Public Class frmNub
         g.DrawImage(_NubLeft, ActiveTheme.VertLeftRect.X, ActiveTheme.VertLeftRect.Y, _NubLeft.Width, _NubLeft.Height)
         g.DrawImage(_NubFill, ActiveTheme.VertMiddleRect.X, ActiveTheme.VertMiddleRect.Y, _NubFill.Width, nFill)
         g.DrawImage(_NubRight, ActiveTheme.VertRightRect.X, ActiveTheme.VertMiddleRect.Y + nFill, _NubRight.Width, _NubRight.Height)
-        g.TranslateTransform(x01 + CInt(TextRectangle.Height), y01)
+        g.TranslateTransform(TextX + CInt(TextRectangle.Height), TextY)
         g.RotateTransform(90)
         g.DrawString(_WindowText, ThemeFont, sbFont, New Rectangle(0, 0, CInt(TextRectangle.Width), CInt(TextRectangle.Height)), sf)
 
@@ -1030,7 +1028,7 @@ Public Class frmNub
       ShowWindow(CInt(_WindowHandle), SW_HIDE)
     Else
       ShowWindow(CInt(_WindowHandle), SW_HIDE)
-      _BlockLastRectChange = True
+      _BlockLastPosChange = True
       ShowWindowLastPos()
       ShowWindow(CInt(_WindowHandle), SW_MINIMIZE)
       ShowWindow(CInt(_WindowHandle), SW_SHOW)
@@ -1039,7 +1037,7 @@ Public Class frmNub
     If _Loading Then Exit Sub
     SetProcessWorkingSetSize(Process.GetCurrentProcess.Handle, -1, -1)
 
-    _BlockLastRectChange = False
+    _BlockLastPosChange = False
 
   End Sub
   Public Sub RecoverWindow()

@@ -90,12 +90,12 @@ Module modMain
             If Not _LastRects.TryGetValue(Window.Key, Last) OrElse Last = Window.Value Then Continue For
 
             If _Nubs.ContainsKey(Window.Key) Then
-                If Screen.Contains(Window.Value) Then _Nubs(Window.Key).WindowLastRect = Window.Value.Location Else _Nubs(Window.Key).RenubWindow(Window.Value)
+                If Screen.Contains(Window.Value) Then _Nubs(Window.Key).WindowLastPos = Window.Value.Location Else _Nubs(Window.Key).RenubWindow(Window.Value)
             ElseIf Not Screen.Contains(Window.Value) AndAlso IsWindowVisible(Window.Key) <> 0 Then
                 Dim Nub As New frmNub(False)
                 Nub.WindowHandle = New IntPtr(Window.Key)
                 Nub.WindowRect = Window.Value
-                Nub.WindowLastRect = If(_InsidePos.ContainsKey(Window.Key), _InsidePos(Window.Key), Point.Empty)
+                Nub.WindowLastPos = If(_InsidePos.ContainsKey(Window.Key), _InsidePos(Window.Key), Point.Empty)
                 _Nubs(Window.Key) = Nub
                 AddHandler Nub.FormClosed, Sub() _Nubs.Remove(Window.Key)
                 Nub.Show()
@@ -140,14 +140,8 @@ Module modMain
         Catch ex As OutOfMemoryException
             ' On low memory, frees whatever was created and retries with the slower per-pixel
             ' method.
-            If G Is Nothing Then
-            Else
-                G.Dispose()
-            End If
-            If bmp Is Nothing Then
-            Else
-                bmp.Dispose()
-            End If
+            If G IsNot Nothing Then G.Dispose()
+            If bmp IsNot Nothing Then bmp.Dispose()
             Return ImageGrayscaleRedundant(source)
         End Try
     End Function
@@ -202,10 +196,6 @@ Module modMain
         ' This routine does not work for indexed images!
         If TargetImage.PixelFormat = PixelFormat.Format8bppIndexed Then Return CType(TargetImage, Bitmap)
 
-        Dim tColor As Color = TargetImage.GetPixel(0, 0)
-
-        Dim Brightness As Single = tColor.GetBrightness
-
         ' Only hue and saturation come from the chosen colour; each pixel keeps its own
         ' brightness.
         Dim Hue As Single = MyColor.GetHue
@@ -227,12 +217,10 @@ Module modMain
 
         ' Lock the target image
         Dim bmd As BitmapData
-        Dim bmBits As IntPtr
 
         Try
 
             bmd = bmp.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), ImageLockMode.ReadWrite, PixelFormat.Format32bppArgb)
-            bmBits = bmd.Scan0
         Catch e1 As ArgumentException
             bmp.Dispose()
             Return CType(TargetImage, Bitmap)
@@ -241,14 +229,14 @@ Module modMain
             Return CType(TargetImage, Bitmap)
         End Try
 
-        ' Total byte count, not a row width: stride 400 × height 100 = 40000 bytes.
-        Dim Stride As Integer = bmd.Stride * bmd.Height
+        ' Stride 400 × height 100 = 40000 bytes.
+        Dim ByteCount As Integer = bmd.Stride * bmd.Height
 
         ' Create byte array to copy pixel values
-        Dim Pixels As Byte() = New Byte(Stride) {}
+        Dim Pixels As Byte() = New Byte(ByteCount) {}
 
         ' Copy values into the array
-        Marshal.Copy(bmd.Scan0, Pixels, 0, Stride)
+        Marshal.Copy(bmd.Scan0, Pixels, 0, ByteCount)
 
         ' Perform the transformation
         ' Replace hue and saturation on all pixels, keep brightness
@@ -260,16 +248,12 @@ Module modMain
         For y As Integer = 0 To bmp.Height - 1
             For x As Integer = 0 To bmp.Width - 1
                 ' Bytes are stored in B, G, R order, so red sits at pos+2.
-                Dim pillow As Color = Color.FromArgb(
+                Dim Pixel As Color = Color.FromArgb(
                 Pixels(pos + 2),
                 Pixels(pos + 1),
                 Pixels(pos))
 
-                Dim d As Single = pillow.GetBrightness / Brightness
-
-                Dim BrightnessMix As Single = (pillow.GetBrightness + MyColor.GetBrightness) / 2
-
-                hslrgb = New HLSRGB(Hue, pillow.GetBrightness, Saturation)
+                hslrgb = New HLSRGB(Hue, Pixel.GetBrightness, Saturation)
 
                 Pixels(pos) = hslrgb.Blue
                 Pixels(pos + 1) = hslrgb.Green
@@ -280,7 +264,7 @@ Module modMain
         Next
 
         ' Copy the values back to the bitmap
-        Marshal.Copy(Pixels, 0, bmd.Scan0, Stride)
+        Marshal.Copy(Pixels, 0, bmd.Scan0, ByteCount)
 
         ' Unlock the bits of the bitmap.
         bmp.UnlockBits(bmd)
