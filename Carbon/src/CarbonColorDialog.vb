@@ -66,7 +66,7 @@ Public Class CarbonColorDialog
     Private _Result As DialogResult
     Private _SetColor As Color
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub CarbonColorDialog_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         _Result = Windows.Forms.DialogResult.OK
 
         ' cbColor clicks are routed to the same handler used to set the initial color below.
@@ -237,13 +237,12 @@ Public Class CarbonColorDialog
 
         If Not _ChangeS Then Return
 
-        Dim VV As Single = Value
         Dim AC As Color = pnlActualColor.BackColor
         Dim RGBC As New ColorConverter.RGB(AC.R, AC.G, AC.B)
         Dim H As ColorConverter.HSV = ColorConverter.RGBtoHSV(RGBC)
         ' For example, slider 0.5 gives CInt(127.5) = 128, since CInt rounds halves to even. Hue
         ' and value come from the current actual color.
-        H.Saturation = CInt(VV * 255)
+        H.Saturation = CInt(Value * 255)
 
         ChangeActualColor(ColorConverter.HSVtoColor(H))
     End Sub
@@ -254,11 +253,10 @@ Public Class CarbonColorDialog
 
         If Not _ChangeL Then Return
 
-        Dim VV As Single = Value
         Dim AC As Color = pnlActualColor.BackColor
         Dim RGBC As New ColorConverter.RGB(AC.R, AC.G, AC.B)
         Dim H As ColorConverter.HSV = ColorConverter.RGBtoHSV(RGBC)
-        H.Value = CInt(VV * 255)
+        H.Value = CInt(Value * 255)
 
         ChangeActualColor(ColorConverter.HSVtoColor(H))
 
@@ -322,9 +320,7 @@ Public Class CarbonColorDialog
     Public Function GetResource(ByVal FileName As String) As Image
         Try
             Dim MyAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetCallingAssembly()
-            Dim Res As String = "Carbon"
-            Res = Res.Replace(" ", "_")
-            Dim MyStream As Stream = MyAssembly.GetManifestResourceStream(Res & "." & FileName)
+            Dim MyStream As Stream = MyAssembly.GetManifestResourceStream("Carbon." & FileName)
             If Not (MyStream Is Nothing) Then
                 Dim input As New Bitmap(MyStream)
                 Return input
@@ -410,14 +406,12 @@ Public Class CarbonColorDialog
     End Sub
     ''' <summary>
     ''' The sliders move here with the _Change flags left True, so each slider handler rebuilds the
-    ''' actual color through a rounded HSV round trip. ChangeActualColor(SetC) must stay last so the
+    ''' actual color through a rounded HSV round trip. ChangeActualColor(c) must stay last so the
     ''' exact chosen color wins.
     ''' </summary>
     Private Sub ColorChanged(ByVal c As Color)
         Try
             With Me
-                Dim SetC As Color = c
-
                 Dim RGBC As New ColorConverter.RGB(c.R, c.G, c.B)
                 Dim H As ColorConverter.HSV = ColorConverter.RGBtoHSV(RGBC)
 
@@ -434,7 +428,7 @@ Public Class CarbonColorDialog
                 .pnlBaseColor.BackColor = ColorConverter.HSVtoColor(H)
                 .LBar.Reset(Color.Black, .pnlBaseColor.BackColor)
 
-                ChangeActualColor(SetC)
+                ChangeActualColor(c)
 
             End With
 
@@ -520,7 +514,6 @@ Public Class CarbonColorDialog
     ''' </summary>
     Friend Function ShowShadow() As Boolean
         Dim osInfo As System.OperatingSystem = System.Environment.OSVersion
-        Dim strVer As String
 
         With osInfo
             Select Case .Platform
@@ -528,7 +521,6 @@ Public Class CarbonColorDialog
                     Select Case .Version.Major
                         Case 5
                             If .Version.Minor = 0 Then
-                                strVer = "Windows 2000"
                                 Return False
                             End If
                     End Select

@@ -150,11 +150,11 @@ Public Class ColorBar
           GradientBrush.InterpolationColors = Colors
           g.FillRectangle(GradientBrush, RectangleBuffer)
         End Using
-        Math.Min(System.Threading.Interlocked.Increment(y), y - 1)
+        y += 1
       End While
     Finally
       ' Make sure Dispose is always called on the Graphics.
-      CType(g, IDisposable).Dispose()
+      g.Dispose()
     End Try
     Return BitmapBuffer
   End Function
@@ -166,7 +166,7 @@ Public Class ColorBar
   ''' <summary>
   ''' Occurs when you click and drag the dropper
   ''' </summary>
-  Private Sub SliderArrow_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+  Private Sub ColorBar_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
     If e.X > 0 And e.X < 203 And e.Y > 0 And e.Y < 20 Then
       SetDropperCursor()
       If e.Button = Windows.Forms.MouseButtons.Left Then
@@ -245,11 +245,9 @@ Public Class ColorBar
       ' GetCallingAssembly returns the assembly of the method that called GetResource. From
       ' SetDropperCursor, that is this library.
       Dim ExecutingAssembly As [Assembly] = Assembly.GetCallingAssembly
-      Dim Asm As String = "Carbon"
-      Asm = Asm.Replace(" ", "_")
       ' The manifest name is "Carbon." plus FileName, for example "Carbon.dropper.cur". A name
       ' that is not found returns Nothing.
-      Return ExecutingAssembly.GetManifestResourceStream(Asm & "." & FileName)
+      Return ExecutingAssembly.GetManifestResourceStream("Carbon." & FileName)
     Catch ex As Exception
     End Try
     Return Nothing

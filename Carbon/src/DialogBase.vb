@@ -69,9 +69,7 @@ Public Class DialogBase
 
     Protected Overrides ReadOnly Property CreateParams() As System.Windows.Forms.CreateParams
         Get
-            Dim CP As CreateParams = New CreateParams
-
-            CP = MyBase.CreateParams
+            Dim CP As CreateParams = MyBase.CreateParams
             ' Keeps the base form's class styles and only adds the shadow bit.
             If (_ShowShadow) Then CP.ClassStyle = CP.ClassStyle Or CS_DROPSHADOW
             Return CP
