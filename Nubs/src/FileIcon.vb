@@ -121,25 +121,25 @@ Public Class FileIcon
     ''' </summary>
     Public Shared Function GetDefaultIcon(ByVal Path As String, Optional ByVal Extract As Boolean = False, Optional ByVal IconSize As IconSize = IconSize.SmallIcon, Optional ByVal SaveIconPath As String = "") As Icon
         Dim sysIcon As Icon
-        Dim num As Integer
+        Dim InfoSize As Integer
         Dim flags As SHGFI
         Dim hIcon As IntPtr
         Dim shfi As New SHFILEINFO(True)
-        Dim hImg As IntPtr = New IntPtr(0)
+        Dim hLargeIcon As IntPtr = New IntPtr(0)
         Dim Stock As Boolean
         Dim fs As IO.FileStream
-        num = Marshal.SizeOf(shfi)
+        InfoSize = Marshal.SizeOf(shfi)
         ' USEFILEATTRIBUTES makes the shell go by the name and the passed attributes, so Path need
         ' not exist.
         flags = SHGFI.ICON Or SHGFI.USEFILEATTRIBUTES
         If Not Extract Then
             flags = flags Or IconSize
-            SHGetFileInfo(Path, FILE_ATTRIBUTE_NORMAL, shfi, num, flags)
+            SHGetFileInfo(Path, FILE_ATTRIBUTE_NORMAL, shfi, InfoSize, flags)
             hIcon = shfi.hIcon
         End If
         ' With Extract set, the shell lookup is skipped and this is the first attempt.
         If hIcon.ToInt32 = 0 Then
-            ExtractIconEx(Path, 0, hImg, hIcon, 1)
+            ExtractIconEx(Path, 0, hLargeIcon, hIcon, 1)
         End If
         If hIcon.ToInt32 = 0 Then
             hIcon = ExtractIcon(0, Path, 1)
@@ -158,7 +158,7 @@ Public Class FileIcon
         ' The stock icon is shared and stays; the shell's or extracted ones, and the large one
         ' ExtractIconEx gives too, are destroyed.
         If Not Stock Then DestroyIcon(hIcon)
-        DestroyIcon(hImg)
+        DestroyIcon(hLargeIcon)
         ' An empty SaveIconPath means the icon is not saved.
         If Not SaveIconPath.Equals(String.Empty) Then
             fs = New IO.FileStream(SaveIconPath, IO.FileMode.Create)

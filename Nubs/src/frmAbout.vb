@@ -11,12 +11,12 @@ Imports System.IO
 Public Class frmAbout
 
     ''' <summary>
-    ''' Mirrors the native SIZE, whose first field is the width, so vSize receives Width.
+    ''' Mirrors the native SIZE: the width, then the height.
     ''' </summary>
     <StructLayout(LayoutKind.Sequential)> _
     Private Structure ST_SIZE
-        Public vSize As Integer
-        Public hSize As Integer
+        Public cx As Integer
+        Public cy As Integer
     End Structure
 
     <StructLayout(LayoutKind.Sequential)> _
@@ -162,11 +162,10 @@ Public Class frmAbout
         Dim wSize As ST_SIZE
         Dim blend As BLENDFUNCTION
 
-        ' Width goes into vSize because that field sits where native SIZE keeps the width.
         wLoc.X = Left
         wLoc.Y = Top
-        wSize.hSize = Height
-        wSize.vSize = Width
+        wSize.cy = Height
+        wSize.cx = Width
         blend.BlendOp = AC_SRC_OVER
         blend.BlendFlags = 0
         ' A constant alpha of 255 with AC_SRC_ALPHA lets each pixel's own alpha decide how

@@ -97,8 +97,8 @@ Public Class frmNub
   End Structure
 
   Private Structure ST_SIZE
-    Dim vSize As Integer
-    Dim hSize As Integer
+    Dim cx As Integer
+    Dim cy As Integer
   End Structure
 
   Private Structure WINDOWPOS
@@ -921,10 +921,8 @@ Public Class frmNub
     topPos.X = Me.Left
     topPos.Y = Me.Top
 
-    ' The first field is sent as the width and the second as the height, so vSize carries Width
-    ' and hSize carries Height.
-    size.hSize = Me.Height
-    size.vSize = Me.Width
+    size.cy = Me.Height
+    size.cx = Me.Width
     blender.BlendOp = AC_SRC_OVER
     blender.BlendFlags = 0
     ' A constant alpha of 255 leaves the bitmap's own per-pixel alpha as the only transparency.
