@@ -482,10 +482,10 @@ Partial Public Class _Config
 		e.Graphics.DrawString(Th.Author, _ThemeListSmallFont, sb, e.Bounds.X + 4 + Th.NubBottom.Width + 10, e.Bounds.Y + 4 + sizTitle.Height + 3)
 
 		If Th.DateAdded <> Nothing Then
-			e.Graphics.DrawString(CStr(Th.DateAdded), _ThemeListSmallFont, sb, e.Bounds.X + 4 + Th.NubBottom.Width + 10, e.Bounds.Y + 4 + sizTitle.Height + +sizDate.Height + 3)
+			e.Graphics.DrawString(CStr(Th.DateAdded), _ThemeListSmallFont, sb, e.Bounds.X + 4 + Th.NubBottom.Width + 10, e.Bounds.Y + 4 + sizTitle.Height + sizDate.Height + 3)
 		End If
 
-		e.Graphics.DrawImage(Th.NubBottom, e.Bounds.X + 4I, e.Bounds.Y + 4 + sizTitle.Height + 3, Th.NubBottom.Width, Th.NubBottom.Height)
+		e.Graphics.DrawImage(Th.NubBottom, e.Bounds.X + 4, e.Bounds.Y + 4 + sizTitle.Height + 3, Th.NubBottom.Width, Th.NubBottom.Height)
 
 		' The focus rectangle is drawn only when the item is focused and not selected.
 		If ((e.State And DrawItemState.Selected) = 0) AndAlso ((e.State And DrawItemState.Focus) <> 0) Then e.DrawFocusRectangle()
